@@ -19,6 +19,8 @@ Module Program
         ' Mono keeps HKLM in files under MONO_REGISTRY_PATH: the tests keep theirs apart.
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Work, "registry"))
         Environment.SetEnvironmentVariable("CONFIGMGR_UPDATE_SOURCE", Packs)
+        ' An exception in a form's handler fails the test, instead of waiting in Mono's dialog.
+        AddHandler Forms.Application.ThreadException, Sub(sender, e) ExceptionDispatchInfo.Capture(e.Exception).Throw()
     End Sub
 
     Function InFolder(name As String) As String
@@ -27,13 +29,18 @@ Module Program
 
     ''' <summary>An internet-connected computer: no site registry value.</summary>
     Sub Client()
-        Registry.LocalMachine.CreateSubKey(ServiceKey).DeleteValue("ImagePath", False)
+        Dim key = Registry.LocalMachine.CreateSubKey(ServiceKey)
+        key.DeleteValue("ImagePath", False)
+        key.Flush()
         Reset()
     End Sub
 
     ''' <summary>A site server whose ImagePath names the test site, with the tool in cd.latest.</summary>
     Sub SiteServer()
-        Registry.LocalMachine.CreateSubKey(ServiceKey).SetValue("ImagePath", Site.Replace("/", "\") + "\bin\x64\smsexec.exe")
+        Dim key = Registry.LocalMachine.CreateSubKey(ServiceKey)
+        key.SetValue("ImagePath", Site.Replace("/", "\") + "\bin\x64\smsexec.exe")
+        ' The stand-in tool reads the value from Mono's files.
+        key.Flush()
         Dim tools = Path.Combine(Site, "cd.latest", "SMSSETUP", "TOOLS", "ServiceConnectionTool")
         Directory.CreateDirectory(tools)
         For Each file In Directory.GetFiles(InFolder("ServiceConnectionTool"))
@@ -48,6 +55,7 @@ Module Program
                 Append(Path.Combine(Site, "EasySetupPayload")).Append(Packs)
             If Directory.Exists(remains) Then Directory.Delete(remains, True)
         Next
+        File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Temp", "ConfigMgr.Update.Manifest.cab"))
     End Sub
 
     ''' <summary>Update packs on the internet, as the stand-in tool takes them.</summary>
@@ -82,17 +90,22 @@ Module Program
         Return form
     End Function
 
+    ''' <summary>The Executing window of this thread's program.</summary>
+    Function ExecutingWindow() As Executing
+        Return Global.ConfigMgr_Offline_Updating.My.MyProject.Forms.Executing
+    End Function
+
     ''' <summary>
-    ''' Clicks the button with the given text on each window with the given caption while the
-    ''' action runs (a modal box is answered from inside its own loop), and tells whether one was
-    ''' clicked. The check, if given, runs as the window is answered.
+    ''' While the action runs, clicks the button with the given text on each window with the given
+    ''' caption (a modal box is answered from inside its own loop) once ready, if given, says so,
+    ''' and tells whether it clicked one.
     ''' </summary>
-    Function Answering(caption As String, answer As String, action As Action, Optional check As Action = Nothing) As Boolean
+    Function Answering(caption As String, answer As String, action As Action, Optional ready As Func(Of Boolean) = Nothing) As Boolean
         Dim answered = False
         Dim timer As New Forms.Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    For Each window In Forms.Application.OpenForms.Cast(Of Forms.Form)().Where(Function(f) f.Text = caption).ToList()
-                                       If check IsNot Nothing Then check()
+                                       If ready IsNot Nothing AndAlso Not ready() Then Continue For
                                        answered = True
                                        window.Controls.OfType(Of Forms.Button)().First(Function(b) b.Text = answer).PerformClick()
                                    Next
