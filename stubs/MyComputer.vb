@@ -2,8 +2,6 @@
 ' CopyFile(source, destination, UIOption, UICancelOption) hands the copy to CopyDirectory and
 ' throws DirectoryNotFoundException. The members that the program calls are forwarded to
 ' Microsoft.VisualBasic.FileIO.FileSystem, which does them.
-Imports Microsoft.VisualBasic.FileIO
-
 Namespace My
     Partial Friend Class MyComputer
         Public Shadows ReadOnly Property FileSystem As New FileSystemForwarder
@@ -11,27 +9,27 @@ Namespace My
 
     Friend Class FileSystemForwarder
         Public Function DirectoryExists(directory As String) As Boolean
-            Return Global.Microsoft.VisualBasic.FileIO.FileSystem.DirectoryExists(directory)
+            Return FileIO.FileSystem.DirectoryExists(directory)
         End Function
 
         Public Sub CreateDirectory(directory As String)
-            Global.Microsoft.VisualBasic.FileIO.FileSystem.CreateDirectory(directory)
+            FileIO.FileSystem.CreateDirectory(directory)
         End Sub
 
         Public Sub CopyDirectory(sourceDirectoryName As String, destinationDirectoryName As String, overwrite As Boolean)
-            Global.Microsoft.VisualBasic.FileIO.FileSystem.CopyDirectory(sourceDirectoryName, destinationDirectoryName, overwrite)
+            FileIO.FileSystem.CopyDirectory(sourceDirectoryName, destinationDirectoryName, overwrite)
         End Sub
 
         Public Sub RenameDirectory(directory As String, newName As String)
-            Global.Microsoft.VisualBasic.FileIO.FileSystem.RenameDirectory(directory, newName)
+            FileIO.FileSystem.RenameDirectory(directory, newName)
         End Sub
 
-        Public Sub CopyFile(sourceFileName As String, destinationFileName As String, showUI As UIOption, onUserCancel As UICancelOption)
-            Global.Microsoft.VisualBasic.FileIO.FileSystem.CopyFile(sourceFileName, destinationFileName, showUI, onUserCancel)
+        Public Sub CopyFile(sourceFileName As String, destinationFileName As String, showUI As FileIO.UIOption, onUserCancel As FileIO.UICancelOption)
+            FileIO.FileSystem.CopyFile(sourceFileName, destinationFileName, showUI, onUserCancel)
         End Sub
 
         Public Sub WriteAllText(file As String, text As String, append As Boolean)
-            Global.Microsoft.VisualBasic.FileIO.FileSystem.WriteAllText(file, text, append)
+            FileIO.FileSystem.WriteAllText(file, text, append)
         End Sub
     End Class
 End Namespace

@@ -1,8 +1,3 @@
-Imports System.Runtime.ExceptionServices
-Imports System.Threading
-Imports Microsoft.Win32
-Imports Forms = System.Windows.Forms
-
 ''' <summary>
 ''' Sets up the computer that the program runs on (registry value, site, program folder), and
 ''' drives the program's own forms as My.Application joins them, each test on a UI thread of its
@@ -20,7 +15,7 @@ Module Program
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Work, "registry"))
         Environment.SetEnvironmentVariable("CONFIGMGR_UPDATE_SOURCE", Packs)
         ' An exception in a form's handler fails the test, instead of waiting in Mono's dialog.
-        AddHandler Forms.Application.ThreadException, Sub(sender, e) ExceptionDispatchInfo.Capture(e.Exception).Throw()
+        AddHandler Windows.Forms.Application.ThreadException, Sub(sender, e) ExceptionDispatchInfo.Capture(e.Exception).Throw()
     End Sub
 
     Function InFolder(name As String) As String
@@ -102,12 +97,12 @@ Module Program
     ''' </summary>
     Function Answering(caption As String, answer As String, action As Action, Optional ready As Func(Of Boolean) = Nothing) As Boolean
         Dim answered = False
-        Dim timer As New Forms.Timer With {.Interval = 100}
+        Dim timer As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   For Each window In Forms.Application.OpenForms.Cast(Of Forms.Form)().Where(Function(f) f.Text = caption).ToList()
+                                   For Each window In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(f) f.Text = caption).ToList()
                                        If ready IsNot Nothing AndAlso Not ready() Then Continue For
                                        answered = True
-                                       window.Controls.OfType(Of Forms.Button)().First(Function(b) b.Text = answer).PerformClick()
+                                       window.Controls.OfType(Of Windows.Forms.Button)().First(Function(b) b.Text = answer).PerformClick()
                                    Next
                                End Sub
         timer.Start()
