@@ -1,6 +1,6 @@
 ' Stand-in for Windows' Shell32 COM library (the shell's folder objects), with only the members
-' that Executing.vb calls. A folder is a directory, or a .cab file that opens as a folder the way
-' Explorer shows it: Debian's gcab lists and extracts its files.
+' that Executing.vb calls: a .cab file opens as a folder the way Explorer shows it (Debian's gcab
+' lists and extracts its files), and a directory takes files copied out of it.
 Namespace Shell32
 
     Public Class Shell
@@ -18,37 +18,27 @@ Namespace Shell32
 
         Public Function Items() As List(Of FolderItem)
             Dim list As New List(Of FolderItem)
-            If Directory.Exists(Location) Then
-                For Each entry In Directory.GetFileSystemEntries(Location)
-                    list.Add(New FolderItem(Me, Path.GetFileName(entry)))
-                Next
-            ElseIf File.Exists(Location) Then
-                For Each entry In Gcab("-t """ + Location + """").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
-                    list.Add(New FolderItem(Me, entry))
-                Next
-            End If
+            For Each entry In Gcab("-t """ + Location + """").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                list.Add(New FolderItem(Me, entry))
+            Next
             Return list
         End Function
 
         ''' <summary>
-        ''' Copies the item into this folder; from a cab, only that file is extracted. vOptions
-        ''' (the shell's dialog flags) has nothing to show here.
+        ''' Extracts only that file of the cab into this folder. vOptions (the shell's dialog
+        ''' flags) has nothing to show here.
         ''' </summary>
         Public Sub CopyHere(vItem As Object, Optional vOptions As Object = Nothing)
             Dim item As FolderItem = vItem
             Dim target = Path.Combine(Location, Path.GetFileName(item.Entry.Replace("\"c, "/"c)))
-            If Directory.Exists(item.Parent.Location) Then
-                File.Copy(Path.Combine(item.Parent.Location, item.Entry), target, True)
-            Else
-                Dim unpacked = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-                Directory.CreateDirectory(unpacked)
-                Try
-                    Gcab("-x -C """ + unpacked + """ """ + item.Parent.Location + """")
-                    File.Copy(Path.Combine(unpacked, item.Entry.Replace("\"c, "/"c)), target, True)
-                Finally
-                    Directory.Delete(unpacked, True)
-                End Try
-            End If
+            Dim unpacked = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+            Directory.CreateDirectory(unpacked)
+            Try
+                Gcab("-x -C """ + unpacked + """ """ + item.Parent.Location + """")
+                File.Copy(Path.Combine(unpacked, item.Entry.Replace("\"c, "/"c)), target, True)
+            Finally
+                Directory.Delete(unpacked, True)
+            End Try
         End Sub
 
         Private Shared Function Gcab(arguments As String) As String
