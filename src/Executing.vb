@@ -13,7 +13,7 @@ Imports ConfigMgr_Offline_Updating.OfflineUpdating
 
 Public Class Executing
     ''' <summary>
-    ''' Output is read only after the process has exited. It is appended to BaseDirectory +
+    ''' Output is read to its end, then the process is awaited. It is appended to BaseDirectory +
     ''' CallString + ".log", and the result is True whatever the exit code.
     ''' </summary>
     Public Function ExecProcess(Command As String, Arguments As String, Message As String, CallString As String)
@@ -26,10 +26,11 @@ Public Class Executing
         p.StartInfo.Arguments = Arguments
         p.StartInfo.CreateNoWindow = True
         p.Start()
-        p.WaitForExit()
         op = p.StandardOutput
         Dim allcontent As String = op.ReadToEnd()
+        p.WaitForExit()
         My.Computer.FileSystem.WriteAllText(AppDomain.CurrentDomain.BaseDirectory + CallString + ".log", allcontent, True)
+        p.Dispose()
         Return True
     End Function
     ''' <summary>
@@ -239,9 +240,8 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                 Dim nfp = AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks\DManifest.xml"
                 Dim objShell As New Shell32.Shell, objCopyFrom As Shell32.Folder, objCopyTo As Shell32.Folder, objFolderItem As Object
                 If ParsingUsingXmlDocumentReader.FileFolderExists(AppDomain.CurrentDomain.BaseDirectory + "ManifestDir") Then
-                    ' cmd.exe runs without being awaited, so the pause gives RmDir time to finish
-                    ' before the folder is created again.
-                    System.Diagnostics.Process.Start("cmd.exe", "/c RmDir """ + AppDomain.CurrentDomain.BaseDirectory + "ManifestDir"" /s /q")
+                    ' cmd.exe is awaited, so RmDir has finished before the folder is created again.
+                    System.Diagnostics.Process.Start("cmd.exe", "/c RmDir """ + AppDomain.CurrentDomain.BaseDirectory + "ManifestDir"" /s /q").WaitForExit()
                     Pause(600)
                     System.IO.Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory + "ManifestDir")
                 Else
@@ -256,6 +256,10 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                     End If
                 Next
                 ProcessCount = Process.GetProcessesByName("ServiceConnectionTool").Count
+                ' The shell may still be extracting when CopyHere returns, so the copy waits for the file.
+                While Not System.IO.File.Exists(ofp) AndAlso CheckProcess("ServiceConnectionTool")
+                    Application.DoEvents()
+                End While
                 My.Computer.FileSystem.CopyFile(ofp, nfp, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.UICancelOption.DoNothing)
                 ' Matching is by process name, so any ServiceConnectionTool instance on the
                 ' machine keeps this loop going, not just the one started above.
@@ -265,11 +269,15 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                     If ParsingUsingXmlDocumentReader.FileFolderExists(AppDomain.CurrentDomain.BaseDirectory + "ManifestDir\Manifest.xml") = True Then        'check to see if the Manifest.xml file is available. If not, extract it again.
                     Else
                         For Each objFolderItem In objCopyFrom.Items
-                            If (objFolderItem.name = "Manifest.xml") = True Then
+                            If (objFolderItem.name = "Manifest") = True Then
                                 objCopyTo.CopyHere(objFolderItem, 20)
                             End If
 
                         Next
+                        ' The shell may still be extracting when CopyHere returns, so the copy waits for the file.
+                        While Not System.IO.File.Exists(ofp) AndAlso CheckProcess("ServiceConnectionTool")
+                            Application.DoEvents()
+                        End While
                         My.Computer.FileSystem.CopyFile(ofp, nfp, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.UICancelOption.DoNothing)
                     End If
 
@@ -285,7 +293,7 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                     DownloadSize.Refresh()
                     ' The cab with the latest write time is taken to be the file currently
                     ' downloading.
-                    Dim CFFP As String = NewestFileInFolder((AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"), "*.cab").ToString
+                    Dim CFFP As String = NewestFileInFolder((AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"), "*.cab")
                     ' Looks up the display text for that cab name in the DManifest.xml copy.
                     Dim CurrentlyDownloadingFile As String = ParsingUsingXmlDocumentReader.Main(CFFP, nfp).ToString
                     CurrentDownload.Text = ("Currently Downloading: " + CurrentlyDownloadingFile)
@@ -293,6 +301,12 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                 End While
             Else
                 Application.DoEvents()
+                Thread.Sleep(100)
+                ' A tool that has ended without the manifest cab will not write it any more.
+                If SchedulerProcess.HasExited AndAlso Not System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Manifest.cab") Then
+                    MessageBox.Show("ServiceConnectionTool ended without downloading the update manifest.", "Download failed", MessageBoxButtons.OK)
+                    GoTo Bottom
+                End If
                 GoTo Top
             End If
             Dim Doit As Integer = MessageBox.Show(Message, "Finished", MessageBoxButtons.YesNo)
@@ -323,8 +337,9 @@ Bottom:     OfflineUpdating.Close()
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         If Process.GetProcessesByName("ServiceConnectionTool").Count > 0 Then
-            For processindex1 = 0 To (Process.GetProcessesByName("ServiceConnectionTool").Count - 1)
-                Process.GetProcessesByName("ServiceConnectionTool")(processindex1).CloseMainWindow()
+            Dim Tools = Process.GetProcessesByName("ServiceConnectionTool")
+            For processindex1 = 0 To (Tools.Count - 1)
+                Tools(processindex1).CloseMainWindow()
             Next
         End If
         Application.Exit()

@@ -46,6 +46,20 @@ Public Class GoTests
     End Sub
 
     <Fact>
+    Sub DownloadEndsWhenTheToolFailsBeforeTheManifest()
+        Client()
+        MakePacks("one.cab")
+        ' Without usage data beside the program the tool refuses to connect.
+        OnUiThread(Sub()
+                       Dim form = MainForm()
+                       Assert.True(Answering("Download failed", "OK", AddressOf form.GoButton.PerformClick))
+                       Assert.True(form.IsDisposed, "disposed")
+                       ExecutingWindow().Close()
+                   End Sub)
+        Assert.False(File.Exists(InFolder("ConfigMgrUpdatePacks/one.cab")))
+    End Sub
+
+    <Fact>
     Sub CancelStopsTheToolAndClosesTheWindows()
         Client()
         MakePacks("one.cab", "two.cab", "three.cab")

@@ -73,8 +73,9 @@ Module Program
                                      End Try
                                  End Sub)
         thread.SetApartmentState(ApartmentState.STA)
+        thread.IsBackground = True
         thread.Start()
-        thread.Join()
+        If Not thread.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("The program's window is still busy")
         If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 

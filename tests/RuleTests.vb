@@ -47,6 +47,16 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Sub OutputBeyondWhatThePipeHoldsIsLoggedWhole()
+        Dim log = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LongOutput.log")
+        File.Delete(log)
+        Dim executing As New Executing()
+        ' seq writes some 110 KB, as a verbose tool run may.
+        Assert.True(Tasks.Task.Run(Function() executing.ExecProcess("seq", "20000", "", "LongOutput")).Wait(TimeSpan.FromMinutes(1)), "returned")
+        Assert.Equal(20000, File.ReadAllLines(log).Length)
+    End Sub
+
+    <Fact>
     Sub NewestFileIsTheLastWrittenMatchingFile()
         Directory.CreateDirectory(Path.Combine(Scratch, "sub"))
         For Each name In {"old.cab", "sub/new.cab", "newer.txt"}
