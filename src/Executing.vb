@@ -14,9 +14,9 @@ Imports ConfigMgr_Offline_Updating.OfflineUpdating
 Public Class Executing
     ''' <summary>
     ''' Output is read to its end, then the process is awaited. It is appended to BaseDirectory +
-    ''' CallString + ".log", and the result is True whatever the exit code.
+    ''' LogName + ".log", and the result is True whatever the exit code.
     ''' </summary>
-    Public Function ExecProcess(Command As String, Arguments As String, Message As String, CallString As String)
+    Public Function ExecProcess(Command As String, Arguments As String, Message As String, LogName As String)
         Dim p As Process = New Process()
         Dim op As StreamReader
         p.StartInfo.FileName = Command
@@ -29,15 +29,15 @@ Public Class Executing
         op = p.StandardOutput
         Dim allcontent As String = op.ReadToEnd()
         p.WaitForExit()
-        My.Computer.FileSystem.WriteAllText(AppDomain.CurrentDomain.BaseDirectory + CallString + ".log", allcontent, True)
+        My.Computer.FileSystem.WriteAllText(AppDomain.CurrentDomain.BaseDirectory + LogName + ".log", allcontent, True)
         p.Dispose()
         Return True
     End Function
     ''' <summary>
     ''' The name is matched without the ".exe" extension.
     ''' </summary>
-    Public Function CheckProcess(ProccessName As String)
-        Dim CheckCSTStatus = Process.GetProcessesByName(ProccessName)
+    Public Function CheckProcess(ProcessName As String)
+        Dim CheckCSTStatus = Process.GetProcessesByName(ProcessName)
         If CheckCSTStatus.Count > 0 Then
             Return True
         Else
@@ -156,31 +156,31 @@ Public Class Executing
     ''' </summary>
     Private Sub Executing_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         Dim LocalAppData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
-        Dim DownloadDest As String = ""
+        Dim DownloadSwitch As String = ""
         ' When more than one option is checked, the last check wins: siteversion over hotfix over
         ' all. Without LaterThan1702 the switch stays empty and is left out of the arguments.
         If OfflineUpdating.LaterThan1702.Enabled Then
             If OfflineUpdating.downloadall.Checked = True Then
-                DownloadDest = "-downloadall"
+                DownloadSwitch = "-downloadall"
             End If
             If OfflineUpdating.downloadhotfix.Checked = True Then
-                DownloadDest = "-downloadhotfix"
+                DownloadSwitch = "-downloadhotfix"
             End If
             If OfflineUpdating.downloadsiteversion.Checked = True Then
-                DownloadDest = "-downloadsiteversion"
+                DownloadSwitch = "-downloadsiteversion"
             End If
         End If
         Dim DmanifestCount As Integer = 0
-        Dim SchedulerProcess = New Process()
+        Dim ToolProcess = New Process()
         Dim TimeStamp As String = DateTime.Now.ToString("yyyyMMdd") + "_" + DateTime.Now.ToString("HHmmss")
         Dim ArgumentString As String
-        Dim Proccess As String
+        Dim LogName As String
         Dim ProcessCount As Integer
         Dim PathToUse As String = OfflineUpdating.PathToUse.Text
         Dim Source As String = OfflineUpdating.ServicingPath.Text
         OfflineUpdating.Hide()
         If OfflineUpdating.ExportUpdateCAB.Checked = True Then   'Export the ConfigMgrUsageData.cab
-            Proccess = "ExportUpdateCab"
+            LogName = "ExportUpdateCab"
             If My.Computer.FileSystem.DirectoryExists(AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUsageData") = True Then
 
 
@@ -193,13 +193,13 @@ Public Class Executing
             My.Computer.FileSystem.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUsageData")
             Dim Message = ("You can review the UsageData that will be sent to microsoft by reviewing the UsageData.csv file located at " + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUsageData. " + Environment.NewLine + Environment.NewLine + " Copy the folder '" + AppDomain.CurrentDomain.BaseDirectory + "' and all its contents to a computer that Is connected to the internet then execute the ConfigMgr Updating Utility from that directory on the internet connected computer to download the availible updates And patches for Configuration Manger.")
             ArgumentString = "-prepare -usagedatadest """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUsageData\Usagedata.cab"""
-            ExecProcess((AppDomain.CurrentDomain.BaseDirectory + "ServiceConnectionTool\ServiceConnectionTool.exe"), ArgumentString, "", Proccess)
+            ExecProcess((AppDomain.CurrentDomain.BaseDirectory + "ServiceConnectionTool\ServiceConnectionTool.exe"), ArgumentString, "", LogName)
             ' Busy-waits until no ServiceConnectionTool process is running.
             While CheckProcess("ServiceConnectionTool") = True
             End While
             ' Export runs only after the prepare step's process is gone from the process list.
             ArgumentString = "-export -dest """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUsageData\UsageData.csv"""
-            ExecProcess((AppDomain.CurrentDomain.BaseDirectory + "ServiceConnectionTool\ServiceConnectionTool.exe"), ArgumentString, Message, Proccess)
+            ExecProcess((AppDomain.CurrentDomain.BaseDirectory + "ServiceConnectionTool\ServiceConnectionTool.exe"), ArgumentString, Message, LogName)
             While CheckProcess("ServiceConnectionTool") = True
             End While
             Dim Doit As Integer = MessageBox.Show(Message, "Finished", MessageBoxButtons.YesNo)
@@ -207,7 +207,7 @@ Public Class Executing
                 System.Diagnostics.Process.Start(AppDomain.CurrentDomain.BaseDirectory)
             End If
         ElseIf OfflineUpdating.DownloadFromInternet.Checked = True Then     'download the Config Mgr Update Packs
-            Proccess = "DownloadFromInternet"
+            LogName = "DownloadFromInternet"
             If My.Computer.FileSystem.DirectoryExists(AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks") = True Then
                 ' An earlier download is kept by renaming it with a yyyyMMdd_HHmmss suffix, so the
                 ' fresh folder starts empty.
@@ -221,12 +221,12 @@ Public Class Executing
             If OfflineUpdating.v1511_1602.Checked = True Then
                 ArgumentString = "-connect -usagedatasrc """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUsageData\UsageData.cab"" -updatepackdest """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"""
             Else
-                ArgumentString = "-connect " + DownloadDest + " -usagedatasrc """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUsageData"" -updatepackdest """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"""
+                ArgumentString = "-connect " + DownloadSwitch + " -usagedatasrc """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUsageData"" -updatepackdest """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"""
             End If
-            SchedulerProcess.StartInfo.FileName = AppDomain.CurrentDomain.BaseDirectory + "ServiceConnectionTool\ServiceConnectionTool.exe"
-            SchedulerProcess.StartInfo.Arguments = ArgumentString
-            SchedulerProcess.StartInfo.WindowStyle = ProcessWindowStyle.Minimized
-            SchedulerProcess.Start()
+            ToolProcess.StartInfo.FileName = AppDomain.CurrentDomain.BaseDirectory + "ServiceConnectionTool\ServiceConnectionTool.exe"
+            ToolProcess.StartInfo.Arguments = ArgumentString
+            ToolProcess.StartInfo.WindowStyle = ProcessWindowStyle.Minimized
+            ToolProcess.Start()
             Thread.Sleep(1000)
 
 ' Polls the local temp folder until the tool has fetched the update manifest cab. The branch at
@@ -293,9 +293,9 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                     DownloadSize.Refresh()
                     ' The cab with the latest write time is taken to be the file currently
                     ' downloading.
-                    Dim CFFP As String = NewestFileInFolder((AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"), "*.cab")
+                    Dim CurrentFile As String = NewestFileInFolder((AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"), "*.cab")
                     ' Looks up the display text for that cab name in the DManifest.xml copy.
-                    Dim CurrentlyDownloadingFile As String = ParsingUsingXmlDocumentReader.Main(CFFP, nfp).ToString
+                    Dim CurrentlyDownloadingFile As String = ParsingUsingXmlDocumentReader.GetContentUrl(CurrentFile, nfp).ToString
                     CurrentDownload.Text = ("Currently Downloading: " + CurrentlyDownloadingFile)
                     CurrentDownload.Refresh()
                 End While
@@ -303,7 +303,7 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                 Application.DoEvents()
                 Thread.Sleep(100)
                 ' A tool that has ended without the manifest cab will not write it any more.
-                If SchedulerProcess.HasExited AndAlso Not System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Manifest.cab") Then
+                If ToolProcess.HasExited AndAlso Not System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Manifest.cab") Then
                     MessageBox.Show("ServiceConnectionTool ended without downloading the update manifest.", "Download failed", MessageBoxButtons.OK)
                     GoTo Bottom
                 End If
@@ -314,7 +314,7 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                 System.Diagnostics.Process.Start(AppDomain.CurrentDomain.BaseDirectory)
             End If
         ElseIf OfflineUpdating.ImportUpdates.Checked = True Then
-            Proccess = "ImportUpdates"
+            LogName = "ImportUpdates"
             ExecuteStatement.Text = "Importing updates into the console. This can take a while, Please be patient..."
             Dim Message = ("Import has completed, it can take 30-90 minutes to process in the site server and show up in the console. Please be patient. You may also need to close and reopen the console ")
             ArgumentString = "-import -updatepacksrc """ + AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"""

@@ -23,8 +23,8 @@ FileFolderExistsError:
 End Function
 'This Function loads the Updates.xml at XMLPath and returns the ContentUrl
 'of the content file whose name is CurrentFile.
-    Function Main(ByVal CurrentFile As String, ByVal XMLPath As String)
-        Main = ""
+    Function GetContentUrl(ByVal CurrentFile As String, ByVal XMLPath As String)
+        GetContentUrl = ""
         Try
             Dim doc As New XmlDocument()
 
@@ -59,7 +59,7 @@ End Function
                 ElseIf Name = CurrentFile Then
                     ' There is no Exit For, so if several entries share the name, the last one
                     ' wins.
-                    Main = ContentUrl
+                    GetContentUrl = ContentUrl
 
                 Else
                 End If
@@ -70,7 +70,7 @@ End Function
 
         Catch ex As Exception
 
-            ' A load failure or missing attribute stops the scan here, and Main keeps any match
+            ' A load failure or missing attribute stops the scan here, and GetContentUrl keeps any match
             ' found before it.
             Console.Write(ex.ToString())
 

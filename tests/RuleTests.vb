@@ -14,18 +14,18 @@ Public Class RuleTests
     <Fact>
     Sub ContentUrlIsFoundByTheFileNameAfterTheLastSlash()
         Dim file = Manifest("http://site/a/Updates.cab", "http://site/b/Other.cab")
-        Assert.Equal("http://site/b/Other.cab", ParsingUsingXmlDocumentReader.Main("Other.cab", file))
-        Assert.Equal("", ParsingUsingXmlDocumentReader.Main("Missing.cab", file))
+        Assert.Equal("http://site/b/Other.cab", ParsingUsingXmlDocumentReader.GetContentUrl("Other.cab", file))
+        Assert.Equal("", ParsingUsingXmlDocumentReader.GetContentUrl("Missing.cab", file))
     End Sub
 
     <Fact>
     Sub LastContentUrlWithTheNameWins()
-        Assert.Equal("http://second/Updates.cab", ParsingUsingXmlDocumentReader.Main("Updates.cab", Manifest("http://first/Updates.cab", "http://second/Updates.cab")))
+        Assert.Equal("http://second/Updates.cab", ParsingUsingXmlDocumentReader.GetContentUrl("Updates.cab", Manifest("http://first/Updates.cab", "http://second/Updates.cab")))
     End Sub
 
     <Fact>
     Sub MissingManifestGivesEmptyUrl()
-        Assert.Equal("", ParsingUsingXmlDocumentReader.Main("Updates.cab", Path.Combine(Scratch, "none.xml")))
+        Assert.Equal("", ParsingUsingXmlDocumentReader.GetContentUrl("Updates.cab", Path.Combine(Scratch, "none.xml")))
     End Sub
 
     <Fact>
