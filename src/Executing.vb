@@ -18,7 +18,6 @@ Public Class Executing
     ''' </summary>
     Public Function ExecProcess(Command As String, Arguments As String, Message As String, LogName As String)
         Dim p As Process = New Process()
-        Dim op As StreamReader
         p.StartInfo.FileName = Command
         p.StartInfo.UseShellExecute = False
         p.StartInfo.RedirectStandardOutput = True
@@ -26,8 +25,7 @@ Public Class Executing
         p.StartInfo.Arguments = Arguments
         p.StartInfo.CreateNoWindow = True
         p.Start()
-        op = p.StandardOutput
-        Dim allcontent As String = op.ReadToEnd()
+        Dim allcontent As String = p.StandardOutput.ReadToEnd()
         p.WaitForExit()
         My.Computer.FileSystem.WriteAllText(AppDomain.CurrentDomain.BaseDirectory + LogName + ".log", allcontent, True)
         p.Dispose()
@@ -67,29 +65,18 @@ Public Class Executing
     ''' </summary>
     Public Function NewestFileInFolder(Directory As String, SearchFilter As String)
         On Error Resume Next
-        Dim myStopWatch As New Stopwatch
-        Dim sDir As String = Directory
         Dim DirInfo As System.IO.DirectoryInfo
-        Dim OverallFile As System.IO.FileInfo = Nothing
         Dim NewestFile As System.IO.FileInfo = Nothing
-        Dim Count As Integer = 0
-        DirInfo = New System.IO.DirectoryInfo(sDir)
+        DirInfo = New System.IO.DirectoryInfo(Directory)
         DirInfo.Refresh()
 
-        myStopWatch.Start()
         For Each FileInfoItem As System.IO.FileInfo In DirInfo.EnumerateFiles(SearchFilter, System.IO.SearchOption.AllDirectories)
-            If OverallFile Is Nothing OrElse
-        FileInfoItem.LastWriteTime > OverallFile.LastWriteTime Then
-                OverallFile = FileInfoItem
-            End If
             If NewestFile Is Nothing OrElse
         FileInfoItem.LastWriteTime > NewestFile.LastWriteTime Then
                 NewestFile = FileInfoItem
             End If
 
-            Count += 1
         Next
-        myStopWatch.Stop()
         Return NewestFile.Name
     End Function
 
@@ -175,8 +162,6 @@ Public Class Executing
         Dim TimeStamp As String = DateTime.Now.ToString("yyyyMMdd") + "_" + DateTime.Now.ToString("HHmmss")
         Dim ArgumentString As String
         Dim LogName As String
-        Dim ProcessCount As Integer
-        Dim PathToUse As String = OfflineUpdating.PathToUse.Text
         Dim Source As String = OfflineUpdating.ServicingPath.Text
         OfflineUpdating.Hide()
         If OfflineUpdating.ExportUpdateCAB.Checked = True Then   'Export the ConfigMgrUsageData.cab
@@ -255,7 +240,6 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                         objCopyTo.CopyHere(objFolderItem, 20)
                     End If
                 Next
-                ProcessCount = Process.GetProcessesByName("ServiceConnectionTool").Count
                 ' The shell may still be extracting when CopyHere returns, so the copy waits for the file.
                 While Not System.IO.File.Exists(ofp) AndAlso CheckProcess("ServiceConnectionTool")
                     Application.DoEvents()
@@ -295,7 +279,7 @@ Top:        If System.IO.File.Exists(LocalAppData + "\Temp\ConfigMgr.Update.Mani
                     ' downloading.
                     Dim CurrentFile As String = NewestFileInFolder((AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks"), "*.cab")
                     ' Looks up the display text for that cab name in the DManifest.xml copy.
-                    Dim CurrentlyDownloadingFile As String = ParsingUsingXmlDocumentReader.GetContentUrl(CurrentFile, nfp).ToString
+                    Dim CurrentlyDownloadingFile As String = ParsingUsingXmlDocumentReader.GetContentUrl(CurrentFile, nfp)
                     CurrentDownload.Text = ("Currently Downloading: " + CurrentlyDownloadingFile)
                     CurrentDownload.Refresh()
                 End While

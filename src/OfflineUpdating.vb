@@ -28,10 +28,7 @@ Public Class OfflineUpdating
         Else
             'Check directories to see what Mode to run in...
             If My.Computer.FileSystem.DirectoryExists(System.AppDomain.CurrentDomain.BaseDirectory + "ConfigMgrUpdatePacks") Then
-                Dim ConnectionToolPath = System.Reflection.Assembly.GetExecutingAssembly().Location
-                Dim ExePath = Application.ExecutablePath
                 Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(System.AppDomain.CurrentDomain.BaseDirectory + "ServiceConnectionTool\ServiceConnectionTool.exe")
-                Dim version As String = fvi.FileMajorPart
                 ' Enabled for tool version 5.0.8540 or later, e.g. 5.0.8539 disables it and 5.1.0
                 ' enables it. GetVersionInfo throws if the exe is missing.
                 If fvi.FileMajorPart > 5 Or (fvi.FileMajorPart = 5 And fvi.FileMinorPart > 0) Or (fvi.FileMajorPart = 5 And fvi.FileMinorPart = 0 And fvi.FileBuildPart >= 8540) Then
@@ -61,10 +58,7 @@ Public Class OfflineUpdating
     End Sub
 
     Private Sub DownloadFromInternet_CheckedChanged(sender As Object, e As EventArgs) Handles DownloadFromInternet.CheckedChanged
-        Dim ConnectionToolPath = System.Reflection.Assembly.GetExecutingAssembly().Location
-        Dim ProgramPath = Application.ExecutablePath
         Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(System.AppDomain.CurrentDomain.BaseDirectory + "ServiceConnectionTool\ServiceConnectionTool.exe")
-        Dim version As String = fvi.FileMajorPart
         If fvi.FileMajorPart > 5 Or (fvi.FileMajorPart = 5 And fvi.FileMinorPart > 0) Or (fvi.FileMajorPart = 5 And fvi.FileMinorPart = 0 And fvi.FileBuildPart >= 8540) Then
             LaterThan1702.Enabled = True
         Else
