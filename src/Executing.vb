@@ -1,15 +1,7 @@
-Imports System.Security.Cryptography
-Imports SWM = System.Windows.Forms
 Imports System.IO
-Imports System.Timers
 Imports System.Math
 Imports System.Threading
-Imports System.Xml
-Imports System.Net.NetworkInformation
-Imports System.Runtime.InteropServices
-Imports System.Diagnostics.CodeAnalysis
 Imports System.Diagnostics.Process
-Imports ConfigMgr_Offline_Updating.OfflineUpdating
 
 Public Class Executing
     ''' <summary>
